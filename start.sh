@@ -16,7 +16,7 @@ fastcgi-mono-server4 /applications=/UI.GBARpt.Web:"$root/src" /socket=tcp:127.0.
 fcgi=$!
 nginx -p "$run" -c "$run/nginx.conf" -g 'daemon off;' &
 web=$!
-trap 'kill $fcgi $web 2>/dev/null; rm -rf "$run"' EXIT
+trap 'kill $fcgi $web 2>/dev/null; wait; rm -rf "$run"' EXIT
 trap 'exit' INT TERM
 
 echo "GBA menu:  http://127.0.0.1:$port/UI.GBARpt.Web/FrmRptMenu.aspx?TranBNo=123&TranSubNo=4"

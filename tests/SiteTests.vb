@@ -1,6 +1,3 @@
-Imports System.Net
-Imports System.Net.Http
-Imports System.Text.RegularExpressions
 Imports NPOI.HSSF.UserModel
 Imports Xunit
 
