@@ -30,9 +30,10 @@ Friend Module TmpTableFile
         Dim keyed As New List(Of DataRow)
         For Each row As DataRow In srcDT.Rows
             If row.Item("acvTranBNo") & "" = parTranBNo Then
-                row.Item("MyKey") = row.Item("gf_processno") & ""
-                If parGroupFlag = "1" Then row.Item("MyKey") &= row.Item("gf_accountno") & ""
-                If parOrgFirst Then row.Item("MyKey") = row.Item("OrgName") & row.Item("MyKey")
+                Dim key As String = row.Item("gf_processno") & ""
+                If parGroupFlag = "1" Then key &= row.Item("gf_accountno") & ""
+                If parOrgFirst Then key = row.Item("OrgName") & key
+                row.Item("MyKey") = key
                 keyed.Add(row)
             End If
         Next
