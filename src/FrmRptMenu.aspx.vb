@@ -68,7 +68,7 @@ Public Class FrmRptMenu
     Private Sub PrintRpt(ByVal parStyleFlag As String)
         Dim i As Integer
         Dim strThisRpt As String
-        Dim strParam As String = "acmYear=" & intDefYear & "&acvTranBNo=" & strDefFullTranNo
+        Dim strParam As String = "acmYear=" & intDefYear & "&acvTranBNo=" & Server.UrlEncode(strDefFullTranNo)
         ' strParam is appended to in place, so it holds the query for one report only. The radio
         ' list allows at most one selection.
         For i = 0 To RBRptList.Items.Count - 1

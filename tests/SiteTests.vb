@@ -95,5 +95,7 @@ Public Class SiteTests
     <Fact>
     Public Sub MenuEncodesTheBatchNumber()
         Assert.Contains("<span id=""LBAacmWordNum"">1&amp;2</span>", GetText("FrmRptMenu.aspx?TranBNo=1%262"))
+        Assert.Equal("../UI.GBARpt.Web/FrmGBA01.aspx?acmYear=0&acvTranBNo=1%262&rptflag=Report10.xls&groupflag=0",
+                     FrameSrc(PostBack("FrmRptMenu.aspx?TranBNo=1%262", "Report10.xls", "BtnList")))
     End Sub
 End Class
