@@ -18,7 +18,7 @@ Public Class FrmGBA02
 
         Dim myDT As DataTable
         If strDefTranBNo <> "" Then
-            myDT = GetGBA01DT(strDefTranBNo, strDefGroupFlag, bolGBAEndLevelFlag)
+            myDT = GetGBA02DT(strDefTranBNo, strDefGroupFlag, bolGBAEndLevelFlag)
         End If
         If Not myDT Is Nothing Then
             ' This is non-empty whenever the source has rows, because the last subtotal is always
@@ -35,7 +35,7 @@ Public Class FrmGBA02
     ''' Expects rows ordered by MyKey so each group is contiguous; otherwise one key yields several
     ''' subtotals.
     ''' </summary>
-    Private Function GetGBA01DT(ByVal parTranBNo As String, Optional ByVal parGroupFlag As String = "0", Optional ByVal parGBAEndLevelFlag As Boolean = False) As DataTable
+    Private Function GetGBA02DT(ByVal parTranBNo As String, Optional ByVal parGroupFlag As String = "0", Optional ByVal parGBAEndLevelFlag As Boolean = False) As DataTable
         Dim resultDT As New DataTable
         resultDT.Columns.Add("DataNo")
         resultDT.Columns.Add("gf_processdate")
