@@ -56,11 +56,11 @@ Public Class FrmGBA01
         Dim defDT As DataTable = DB.LSBAct.DAT.GBAFun.GetGBATmpTableDT(parTranBNo, 0, parGroupFlag)
 
         Dim TotalAmount As Double = 0
-        Dim StyleKey As String = ""
+        Dim GroupKey As String = ""
         Dim curRow As Integer = 0
         Dim myi As Integer
         For myi = 0 To defDT.Rows.Count - 1
-            If StyleKey <> defDT.Rows(myi).Item("MyKey") Then
+            If GroupKey <> defDT.Rows(myi).Item("MyKey") Then
                 ' A key change closes the previous group, and myi > 0 avoids a subtotal before the
                 ' first row. For example, keys A, A, B with 100, 50, 30 give rows A, A, 150, B,
                 ' 30, with DataNo 1 to 5.
@@ -74,7 +74,7 @@ Public Class FrmGBA01
                     rowTotal.Item("gf_amount") = TotalAmount
                     resultDT.Rows.Add(rowTotal)
                 End If
-                StyleKey = defDT.Rows(myi).Item("MyKey")
+                GroupKey = defDT.Rows(myi).Item("MyKey")
                 TotalAmount = 0
             End If
 

@@ -57,11 +57,11 @@ Public Class FrmGBA02
         Dim defDT As DataTable = TmWGBA.ToWGBA.GetWGBATmpTableDT(parTranBNo, 0, parGroupFlag, parGBAEndLevelFlag)
 
         Dim TotalAmount As Double = 0
-        Dim StyleKey As String = ""
+        Dim GroupKey As String = ""
         Dim curRow As Integer = 0
         Dim myi As Integer
         For myi = 0 To defDT.Rows.Count - 1
-            If StyleKey <> defDT.Rows(myi).Item("MyKey") Then
+            If GroupKey <> defDT.Rows(myi).Item("MyKey") Then
                 ' The first row only sets the key. Each later key change writes the previous
                 ' group's subtotal before the new group starts.
                 If myi > 0 Then
@@ -74,7 +74,7 @@ Public Class FrmGBA02
                     resultDT.Rows.Add(rowTotal)
 
                 End If
-                StyleKey = defDT.Rows(myi).Item("MyKey")
+                GroupKey = defDT.Rows(myi).Item("MyKey")
                 TotalAmount = 0
             End If
 
