@@ -14,7 +14,7 @@ Public Class FrmGBA02
         strDefGroupFlag = Val(Request.QueryString("groupflag") & "")
         ' Only the exact value "1" turns the end-level option on. Anything else, including a
         ' missing value, gives False.
-        bolGBAEndLevelFlag = IIf((Request.QueryString("GBAEndLevelFlag") & "") = "1", True, False)
+        bolGBAEndLevelFlag = (Request.QueryString("GBAEndLevelFlag") & "") = "1"
 
         Dim myDT As DataTable
         If strDefTranBNo <> "" Then
